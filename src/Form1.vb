@@ -417,7 +417,9 @@ beendung:
         End If
         ' Erw tells the worker and the turning step in Lesen to use scan.tif.
         Erw = ".tif"
-        MyImage.Save(PpTif)
+        ' libgdiplus does not map the backslash in PpTif, so the path is given with the system's
+        ' separator.
+        MyImage.Save(PpTif.Replace(C, IO.Path.DirectorySeparatorChar))
 
         Durchlauf = 0
 

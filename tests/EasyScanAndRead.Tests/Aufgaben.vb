@@ -10,4 +10,21 @@ Public Class Aufgaben
                 Assert.StartsWith("Willkommen bei EasyScan", F.LblHallo.Text)
             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub ScannenUndLesen_zeigt_den_Text_der_Seite()
+        Environment.SetEnvironmentVariable("SCANNER_IMAGE", Seite(NeuerOrdner("Scanner"), "seite.png"))
+        Try
+            MitForm1(
+                Sub(F)
+                    F.CmdStart.PerformClick()
+                    Warten(Function() F.Rtf.Visible OrElse Meldungen.Count > 0)
+                    Assert.Empty(Meldungen)
+                    Assert.Contains("Antrag bei uns", F.Rtf.Text)
+                    Assert.True(F.CmdSpeichern.Enabled)
+                End Sub)
+        Finally
+            Environment.SetEnvironmentVariable("SCANNER_IMAGE", Nothing)
+        End Try
+    End Sub
 End Class
