@@ -776,8 +776,10 @@ Auswertung:
         ' TrennElement. InStr is 1-based, so Remove(P - 1) drops the separator and everything
         ' after it.
         Grafikname = Grafikname.Remove(P - 1)
-        ' Lowercasing lets Erw match the lowercase Select Case labels in Tesserract and Lesen, and
-        ' the comparison with the working file names below.
+        ' The file is copied from the path as chosen. Lowercasing lets Erw match the lowercase
+        ' Select Case labels in Tesserract and Lesen, and the comparison with the working file
+        ' names below.
+        VollerDateiname = Grafikname
         Grafikname = Grafikname.ToLower
         P = InStrRev(Grafikname, ".")
         Erw = Mid(Grafikname, P)
@@ -804,7 +806,7 @@ Auswertung:
         GrafikLesen = True
         Snd(WTon)
         ' From here on, all processing uses this copy, and the chosen file itself is not turned.
-        FileCopy(Grafikname, Pp & "scan" & Erw)
+        FileCopy(VollerDateiname, Pp & "scan" & Erw)
         Durchlauf = 0
 
         BackgroundWorker1.RunWorkerAsync(60000)

@@ -27,4 +27,21 @@ Public Class Aufgaben
             Environment.SetEnvironmentVariable("SCANNER_IMAGE", Nothing)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub GrafikLesen_liest_die_gewählte_Datei()
+        Dim Ordner As String = NeuerOrdner("Bilder")
+        Seite(Ordner, "Brief.png")
+        MitForm1(
+            Sub(F)
+                Setze(F, "Pfad", Ordner)
+                F.CmdGrafik.PerformClick()
+                Assert.Equal(0, F.LstBox.SelectedIndex)
+                Taste(F, "LstBox_KeyPress", ChrW(13))
+                Warten(Function() F.Rtf.Visible OrElse Meldungen.Count > 1)
+                Assert.Contains("Antrag bei uns", F.Rtf.Text)
+                Escape(F)
+                Assert.True(F.LstBox.Visible)
+            End Sub)
+    End Sub
 End Class
