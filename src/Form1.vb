@@ -711,6 +711,8 @@ beendung:
                                 FF = Shell("""convert.exe"" scan.jpg -rotate 180 scan.jpg", AppWinStyle.Hide, True, 60000)
                             Case ".jpeg"
                                 FF = Shell("""convert.exe"" scan.jpeg -rotate 180 scan.jpeg", AppWinStyle.Hide, True, 60000)
+                            Case ".png"
+                                FF = Shell("""convert.exe"" scan.png -rotate 180 scan.png", AppWinStyle.Hide, True, 60000)
                             Case ".tif"
                                 FF = Shell("""convert.exe"" scan.tif -rotate 180 scan.tif", AppWinStyle.Hide, True, 60000)
                         End Select
@@ -726,6 +728,8 @@ beendung:
                                 FF = Shell("""convert.exe"" scan.jpg -rotate 90 scan.jpg", AppWinStyle.Hide, True, 60000)
                             Case ".jpeg"
                                 FF = Shell("""convert.exe"" scan.jpeg -rotate 90 scan.jpeg", AppWinStyle.Hide, True, 60000)
+                            Case ".png"
+                                FF = Shell("""convert.exe"" scan.png -rotate 90 scan.png", AppWinStyle.Hide, True, 60000)
                             Case ".tif"
                                 FF = Shell("""convert.exe"" scan.tif -rotate 90 scan.tif", AppWinStyle.Hide, True, 60000)
                         End Select
