@@ -109,8 +109,8 @@ Public Class Form1
     End Sub
     ''' <summary>
     ''' KeyPreview is set on the form, so Escape reaches this handler whichever control has focus.
-    ''' Escape steps back one level from the image list, folder view, text view or settings. On the
-    ''' start screen it quits the program.
+    ''' Escape steps back one level from the save choice, image list, folder view, text view or
+    ''' settings. On the start screen it quits the program.
     ''' </summary>
     Private Sub Form1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         ' ==========================================================
@@ -125,7 +125,12 @@ Public Class Form1
                 KommeVonOrdneransicht = False
             Else
                 Durchlauf = 0
-                If GrafikLesen = True Then
+                If LstWahl.Visible = True Then
+                    ' Aus der Auswahl beim Speichern zurück zum Text
+                    LstWahl.Visible = False
+                    Rtf.Visible = True
+                    Rtf.Focus()
+                ElseIf GrafikLesen = True Then
                     Me.Focus()
                     LstBox.Visible = True
                     LstBox.Show()
@@ -833,9 +838,11 @@ Auswertung:
                     LstWahl.Visible = False
                     Überschreiben()
                 End If
-            Case 27
-                LstWahl.Visible = False
-                Rtf.Focus()
+                If LstWahl.SelectedIndex = 2 Then
+                    LstWahl.Visible = False
+                    Rtf.Visible = True
+                    Rtf.Focus()
+                End If
             Case Else : Exit Sub
         End Select
     End Sub

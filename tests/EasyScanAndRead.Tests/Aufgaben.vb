@@ -44,4 +44,43 @@ Public Class Aufgaben
                 Assert.True(F.LstBox.Visible)
             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub Speichern_schreibt_den_Text_nach_Gespeicherte_Texte()
+        MitForm1(
+            Sub(F)
+                Lesen(F, Brieftext & vbLf)
+                Antworten.Enqueue("d:\briefe\brief1")
+                F.CmdSpeichern.PerformClick()
+                Assert.Equal((Brieftext & vbLf).Replace(vbLf, vbCrLf),
+                             File.ReadAllText(Path.Combine(Programmordner, "Gespeicherte Texte", "brief1.txt")))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Einstellungen_OK_schreibt_die_Ini_und_gilt_sofort()
+        MitForm1(
+            Sub(F)
+                F.CmdEinstellungen.PerformClick()
+                F.LstEinstell.SelectedIndex = 2
+                F.CmdOk.PerformClick()
+                Assert.Equal("02", File.ReadAllText(Path.Combine(Programmordner, "Easyscanandread.ini")))
+                Assert.Equal(2, Lies(F, "Drehaktion"))
+                Assert.False(F.LstEinstell.Visible)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Escape_geht_vom_Text_zurück_und_beendet_auf_dem_Startbild()
+        MitForm1(
+            Sub(F)
+                Lesen(F, Brieftext & vbLf)
+                Escape(F)
+                Assert.False(F.Rtf.Visible)
+                Assert.True(F.CmdStart.Enabled AndAlso F.CmdSpeichern.Enabled)
+                Assert.Equal(CloseReason.None, Beendet)
+                Escape(F)
+                Assert.Equal(CloseReason.ApplicationExitCall, Beendet)
+            End Sub)
+    End Sub
 End Class

@@ -124,7 +124,6 @@ Friend Module Hilfen
 
     ' Zeichnet den Brief als PNG-Seite, auf Wunsch gedreht, und gibt den Pfad zurück.
     Friend Function Seite(Ordner As String, Name As String, Optional Drehung As RotateFlipType = RotateFlipType.RotateNoneFlipNone) As String
-        Directory.CreateDirectory(Ordner)
         Dim Datei As String = Path.Combine(Ordner, Name)
         Using Bild As New Bitmap(1600, 900), G As Graphics = Graphics.FromImage(Bild), Schrift As New Font("DejaVu Sans", 26)
             G.Clear(Color.White)
