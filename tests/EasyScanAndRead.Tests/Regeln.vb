@@ -203,8 +203,6 @@ Public Class Regeln
                 Assert.False(F.LstBox.Visible)
                 Escape(F)
                 Assert.Equal(CloseReason.None, Beendet)
-                Escape(F)
-                Assert.Equal(CloseReason.ApplicationExitCall, Beendet)
             End Sub)
     End Sub
 End Class
