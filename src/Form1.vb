@@ -595,7 +595,9 @@ beendung:
             ' --------------------------------------------------------------------------------
             ' Weg mit doppelten Leerzeichen!
             ' --------------------------------------------------------------------------------
-            Ausgabe0 = Replace(Ausgabe0, lzz, lz)
+            Do While InStr(Ausgabe0, lzz) > 0
+                Ausgabe0 = Replace(Ausgabe0, lzz, lz)
+            Loop
 
             ' -------------------------------------
             ' Beseitigung vor Zeilenumbruch
@@ -616,6 +618,8 @@ beendung:
             ' message is the 60000 ms wait of the tesseract Shell call.
             If Len(Ausgabe) < 4 Then
                 MsgBox("Leerseite oder nach einer Minute keine Texterkennung!", MsgBoxStyle.Exclamation)
+                ' After a scan the buttons come back; from the file list the list stays in use.
+                If LstBox.Visible = False Then AlleCmdsEinschaltenaußerSpeichern()
                 CmdStart.Focus()
                 Exit Sub
             End If
@@ -759,6 +763,7 @@ Einklang:
         Catch ex As Exception
             Snd(Pp & RTon)
             LblMoment.Visible = False
+            If LstBox.Visible = False Then AlleCmdsEinschaltenaußerSpeichern()
             MsgBox(Err.Description)
         End Try
 
@@ -776,6 +781,9 @@ Einklang:
         End Select
         Exit Sub
 Auswertung:
+        ' The list keeps the focus while a page is read, so Enter may come again before the
+        ' worker is done.
+        If BackgroundWorker1.IsBusy Then Exit Sub
         LblHallo.Dispose()
         LblHallo.Visible = False
         Dim P As Integer

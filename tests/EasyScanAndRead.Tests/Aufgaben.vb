@@ -38,6 +38,8 @@ Public Class Aufgaben
                 F.CmdGrafik.PerformClick()
                 Assert.Equal(0, F.LstBox.SelectedIndex)
                 Taste(F, "LstBox_KeyPress", ChrW(13))
+                ' Ein zweites Enter, während die Seite noch gelesen wird, bleibt ohne Folgen.
+                Taste(F, "LstBox_KeyPress", ChrW(13))
                 Warten(Function() F.Rtf.Visible OrElse Meldungen.Count > 1)
                 Assert.Contains("Antrag bei uns", F.Rtf.Text)
                 Escape(F)

@@ -7,9 +7,12 @@ Public Class Regeln
                 Lesen(F, "Sehr  geehrte Frau Müller," & vbLf & vbLf & "lch kann ~#~ das Straße ÄRGER." & vbLf)
                 Assert.Equal("Sehr geehrte Frau Müller," & vbLf & "ich kann das Straße ÄRGER." & vbLf, F.Rtf.Text)
                 Escape(F)
+                ' Wie nach einem Scan sind die Knöpfe aus; nach der Leerseite sind sie wieder da.
+                F.AlleCmdsAusschalten()
                 Lesen(F, "~ a" & vbLf)
                 Assert.False(F.Rtf.Visible)
                 Assert.Contains("Leerseite", Meldungen.Single())
+                Assert.True(F.CmdStart.Enabled)
             End Sub)
     End Sub
 
