@@ -24,7 +24,8 @@ Public Class CommonDialog
         End If
         ' Die GUIDs der WIA-Formate sind die von GDI+ (ImageFormat.Tiff und so fort).
         Dim Daten As New IO.MemoryStream()
-        Using Bild As New Bitmap(Seite)
+        ' Die Kopie in 32 Bit, denn libgdiplus speichert Graustufen- und Palettenbilder nicht als TIFF.
+        Using Datei As New Bitmap(Seite), Bild As New Bitmap(Datei)
             Bild.Save(Daten, New ImageFormat(New Guid(FormatID)))
         End Using
         Return New ImageFile(Daten.ToArray())
