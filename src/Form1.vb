@@ -794,7 +794,7 @@ Auswertung:
         ' after it.
         Grafikname = Grafikname.Remove(P - 1)
         ' The file is copied from the path as chosen. Lowercasing lets Erw match the lowercase
-        ' Select Case labels in Tesserract and Lesen, and the comparison with the working file
+        ' Select Case labels in Tesseract and Lesen, and the comparison with the working file
         ' names below.
         VollerDateiname = Grafikname
         Grafikname = Grafikname.ToLower
@@ -887,7 +887,7 @@ Auswertung:
     ''' nothing. With the output base name "scan", tesseract writes scan.txt, which Lesen reads.
     ''' Extensions other than the five listed start no process.
     ''' </summary>
-    Private Sub Tesserract(ByVal endung As String)
+    Private Sub Tesseract(ByVal endung As String)
         ' ====================================================
         Dim FF As Integer
         Snd(Pp & WTon)
@@ -911,7 +911,7 @@ Auswertung:
     ''' psm 1 asks tesseract for automatic page segmentation with orientation and script detection.
     ''' Only setting 3 (turning including column detection) uses it.
     ''' </summary>
-    Private Sub TesserractPsm(ByVal endung As String)
+    Private Sub TesseractPsm(ByVal endung As String)
         Dim FF As Integer
         Snd(Pp & WTon)
         If My.Computer.FileSystem.FileExists(Pp & "scan.txt") Then
@@ -1103,7 +1103,7 @@ Auswertung:
 
         Dim timeToSleep As Integer = CInt(Fix(e.Argument))
 
-        ' Hier langsamen Prozess (Tesserract) starten!
+        ' Hier langsamen Prozess (Tesseract) starten!
         Dim CurrentWorker As BackgroundWorker = _
             CType(sender, System.ComponentModel.BackgroundWorker)
         e.Cancel = TimeConsumingOperation(CurrentWorker, timeToSleep)
@@ -1138,9 +1138,9 @@ Auswertung:
 
         ' Arbeitsauftrag ===> Arbeit!
         If Drehaktion = 3 Then
-            TesserractPsm(Erw)
+            TesseractPsm(Erw)
         Else
-            Tesserract(Erw)
+            Tesseract(Erw)
         End If
 
         ' Zustandsmeldung "Beendet" zurückgeben:
