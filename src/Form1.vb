@@ -255,10 +255,10 @@ selber:
             Print(F, "11")
             FileClose(F)
         End If
-        Dim sektrat As Integer = FreeFile()
-        FileOpen(sektrat, Pp & IniDatei, OpenMode.Input)
-        IniString = InputString(sektrat, LOF(sektrat))
-        FileClose(sektrat)
+        Dim IniNummer As Integer = FreeFile()
+        FileOpen(IniNummer, Pp & IniDatei, OpenMode.Input)
+        IniString = InputString(IniNummer, LOF(IniNummer))
+        FileClose(IniNummer)
         ' Anything beyond two characters, such as a line break added while editing the file, is
         ' cut off.
         If Len(IniString) > 2 Then
