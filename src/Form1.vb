@@ -985,26 +985,22 @@ Auswertung:
         ' Ordner mit Grafiken anzeigen
         LstBox.Visible = False
         Me.Focus()
-        Dim AAPfad As String
-        Dim Ergebnis As Long
+        Dim Ergebnis As DialogResult
         With FolderBrowserDialog1
             .Reset()
             .ShowNewFolderButton = False
             .SelectedPath = Pfad
-            ' For a DialogResult, GetHashCode returns the enum value: 1 is OK, 2 is Cancel. Any
-            ' other result does nothing.
-            Ergebnis = .ShowDialog().GetHashCode
+            ' Any result other than OK or Cancel does nothing.
+            Ergebnis = .ShowDialog()
         End With
         Pfad = FolderBrowserDialog1.SelectedPath
         Select Case Ergebnis
-            Case 1
-                AAPfad = Pfad
-                If AAPfad.EndsWith(C) = False Then AAPfad = AAPfad & C
+            Case DialogResult.OK
                 ' ZeigDateiListe calls ZeigOrdner again when the folder holds no image files, so
                 ' the dialog returns until a folder with images is chosen or it is cancelled.
                 ZeigDateiListe(Pfad)
                 Exit Sub
-            Case 2
+            Case DialogResult.Cancel
                 ' After cancelling, the next Escape only clears this flag instead of going back a
                 ' level or quitting.
                 KommeVonOrdneransicht = True
