@@ -282,7 +282,7 @@ selber:
             GoTo selber
         End If
         ' The check above ensures a value of 0 to 3 here.
-        LstEinstell.SelectedIndex() = Drehaktion
+        LstEinstell.SelectedIndex = Drehaktion
         ' ------------------------------------------------------------
         ' Sprung hierhin, wenn irgendwo eine fehlende Datei vermerkt
         ' wurde und abstürzen müßte
@@ -334,7 +334,7 @@ beendung:
         End If
         ' Writes the two-character ini value. Example: "12" means scanner presets on and three
         ' turns by 90 degrees.
-        Print(F, "" & UseAutoScan & LstEinstell.SelectedIndex.ToString())
+        Print(F, UseAutoScan & LstEinstell.SelectedIndex.ToString())
         FileClose(F)
         ' The new setting applies to the next page without reading the ini file again.
         Drehaktion = LstEinstell.SelectedIndex
@@ -390,7 +390,6 @@ beendung:
         ' Einlesen enthält am Ende der Scan-Aktivitäten den 
         ' Dateinamen, unter dem das Bild zu finden ist
         ' --------------------------------------------------------------
-        Einlesen = ""
         Einlesen = scanImage()
         Application.DoEvents()
         ' --------------------------------------------------------------
@@ -404,7 +403,7 @@ beendung:
 
         ' ShowMyImage must run before the Save below, because it fills MyImage from the scanned
         ' temp file.
-        Call ShowMyImage(strTempImagePath, CInt(900), CInt(1200))
+        Call ShowMyImage(strTempImagePath, 900, 1200)
 
         AlleCmdsAusschalten()
         Me.Focus()
@@ -1058,7 +1057,6 @@ Auswertung:
         End Try
 
         If (scan IsNot Nothing) Then
-            strTempImagePath = ""
             ' GetRandomFileName gives a fresh name for each scan.
             strTempImagePath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), System.IO.Path.GetRandomFileName())
             scan.SaveFile(strTempImagePath)
@@ -1097,7 +1095,7 @@ Auswertung:
          ByVal e As System.ComponentModel.DoWorkEventArgs) _
         Handles BackgroundWorker1.DoWork
 
-        Dim timeToSleep As Integer = CInt(Fix(e.Argument))
+        Dim timeToSleep As Integer = CInt(e.Argument)
 
         ' Hier langsamen Prozess (Tesseract) starten!
         Dim CurrentWorker As BackgroundWorker = _
