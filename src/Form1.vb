@@ -540,7 +540,7 @@ beendung:
 
             Dim Wortanzahl As Integer
 
-            Dim pf2 As Integer = 1
+            Dim Wortanfang As Integer = 1
             Dim lang As Integer
 
             ' --------------------------------------
@@ -548,16 +548,16 @@ beendung:
             ' --------------------------------------
             Dim Gutzahl1 As Integer = 0
             Dim Bezug As Single
-            ' Each pass takes the text from pf2 up to the next single space as one token.
+            ' Each pass takes the text from Wortanfang up to the next single space as one token.
             ' Wortanzahl counts every token found this way, line-feed tokens included, and is
             ' later compared with 30.
             Do
-                trennc = InStr(pf2, Ausgabe, lz)
+                trennc = InStr(Wortanfang, Ausgabe, lz)
                 If trennc > 0 Then
-                    txtMit = Mid(Ausgabe, pf2, trennc - pf2)
+                    txtMit = Mid(Ausgabe, Wortanfang, trennc - Wortanfang)
                     Wortanzahl = Wortanzahl + 1
                 End If
-                pf2 = trennc + 1
+                Wortanfang = trennc + 1
                 If txtMit <> vbLf Then
                     Gutzahl1 = 0
                     For lang = 1 To Len(txtMit)
@@ -932,36 +932,35 @@ Auswertung:
     Private Sub ZeigDateiListe(ByVal Ordner As String)
         Rtf.Visible = False
         LstBox.Items.Clear()
-        Dim Dts As String
+        Dim Dateiname As String
         Dim File As String
         Dim p As Integer
-        Dim SD As String
+        Dim Größenangabe As String
         For Each File In My.Computer.FileSystem.GetFiles(Ordner)
-            Dim Dts2 As Long
-            SD = "B "
-            Dts2 = (My.Computer.FileSystem.GetFileInfo(File)).Length
+            Dim Dateigröße As Long
+            Dateigröße = (My.Computer.FileSystem.GetFileInfo(File)).Length
             ' Sizes use decimal units and are rounded down. Example: 1,234,567 bytes show as
             ' "1MB", 45,678 bytes as "45KB", 999 bytes as "999B".
-            If Dts2 > 999999 Then
-                Dts2 = Int(Dts2 / 1000000)
-                SD = Dts2.ToString & "MB  "
-            ElseIf Dts2 > 999 Then
-                Dts2 = Int(Dts2 / 1000)
-                SD = Dts2.ToString & "KB  "
+            If Dateigröße > 999999 Then
+                Dateigröße = Int(Dateigröße / 1000000)
+                Größenangabe = Dateigröße.ToString & "MB  "
+            ElseIf Dateigröße > 999 Then
+                Dateigröße = Int(Dateigröße / 1000)
+                Größenangabe = Dateigröße.ToString & "KB  "
             Else
-                SD = Dts2.ToString & "B  "
+                Größenangabe = Dateigröße.ToString & "B  "
             End If
 
             ' Lowercased so the extension test ignores case.
-            Dts = LCase((My.Computer.FileSystem.GetFileInfo(File)).Name)
-            p = InStrRev(Dts, ".")
+            Dateiname = LCase((My.Computer.FileSystem.GetFileInfo(File)).Name)
+            p = InStrRev(Dateiname, ".")
             If p > 0 Then
-                Dim Subext = Mid(Dts, p)
+                Dim Subext = Mid(Dateiname, p)
                 ' The extension including its dot is searched in ErwKette, so .bmp, .jpeg, .jpg,
                 ' .png and .tif files are listed.
                 If ErwKette.Contains(Subext) Then
                     '---- This is Where the ListBox is Made to Populate.
-                    LstBox.Items.Add((My.Computer.FileSystem.GetFileInfo(File)).Name & TrennElement & SD &
+                    LstBox.Items.Add((My.Computer.FileSystem.GetFileInfo(File)).Name & TrennElement & Größenangabe &
                         CStr((My.Computer.FileSystem.GetFileInfo(File)).LastWriteTimeUtc))
                 End If
             End If
