@@ -12,7 +12,7 @@ Public Class Form1
 #Region "Konstanten"
     Private Const BWG As String = "Blatt wird gedreht und neu gelesen ..."
     Private Const BWWG As String = "Blatt wird wieder gedreht und neu gelesen ..."
-    Private Const C As String = "\"
+    Private Const Backslash As String = "\"
     Private Const ErwKette As String = ".bmp.jpeg.jpg.png.tif"
     Private Const gZ As String = "abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZ0123456789-()äöüÄÖÜß"
     Private Const IniDatei As String = "Easyscanandread.ini"
@@ -209,8 +209,8 @@ Public Class Form1
         ' braucht, weil die Quelle immer ohne Backslash
         ' angesetzt ist!
         ' -------------------------------------------------------
-        If Not Pp.EndsWith(C) Then
-            Pp = Pp & C
+        If Not Pp.EndsWith(Backslash) Then
+            Pp = Pp & Backslash
         End If
 
         ppG = Pp & "Gespeicherte Texte"
@@ -218,7 +218,7 @@ Public Class Form1
         If My.Computer.FileSystem.DirectoryExists(ppG) = False Then
             My.Computer.FileSystem.CreateDirectory(ppG)
         End If
-        ppG = ppG & C
+        ppG = ppG & Backslash
 
         If My.Computer.FileSystem.DirectoryExists(Pp & "tessdata") = False Then
             My.Computer.FileSystem.CreateDirectory(Pp & "tessdata")
@@ -362,7 +362,7 @@ beendung:
         If Eingabe = "" Then
             Rtf.Focus()
         Else
-            Dim F As Integer = InStrRev(Eingabe, C)
+            Dim F As Integer = InStrRev(Eingabe, Backslash)
             If F > 0 Then Eingabe = Eingabe.Remove(0, F)
             ' The path part is dropped and ".txt" added, so texts always land in "Gespeicherte
             ' Texte". Example: "d:\briefe\brief1" becomes ppG & "brief1.txt".
@@ -423,7 +423,7 @@ beendung:
         Erw = ".tif"
         ' libgdiplus does not map the backslash in PpTif, so the path is given with the system's
         ' separator.
-        MyImage.Save(PpTif.Replace(C, IO.Path.DirectorySeparatorChar))
+        MyImage.Save(PpTif.Replace(Backslash, IO.Path.DirectorySeparatorChar))
 
         Durchlauf = 0
 
@@ -786,7 +786,7 @@ Auswertung:
         LblHallo.Dispose()
         LblHallo.Visible = False
         Dim P As Integer
-        Grafikname = Pfad & C & LstBox.SelectedItem
+        Grafikname = Pfad & Backslash & LstBox.SelectedItem
         P = InStr(Grafikname, TrennElement)
         ' Entries are "name  **  size  date", and the name is everything before the first
         ' TrennElement. InStr is 1-based, so Remove(P - 1) drops the separator and everything
@@ -874,7 +874,7 @@ Auswertung:
         ' ------------------------------------------
         ' Tondatei im Hintergrund abspielen
         ' ------------------------------------------
-        If GibWieder.Contains(C) = False Then GibWieder = Pp & GibWieder
+        If GibWieder.Contains(Backslash) = False Then GibWieder = Pp & GibWieder
         Try
             My.Computer.Audio.Play(GibWieder, AudioPlayMode.Background)
         Catch ex As Exception
